@@ -1,0 +1,5 @@
+''' <summary>
+''' The item carried by ItemEventArgs.
+''' </summary>
+Public NotInheritable Class Payload
+End Class
