@@ -166,7 +166,6 @@ Public NotInheritable Class MainForm
     ''' ReportProgress. Progress 1 carries a status text and 99 carries a result to be logged.
     ''' </summary>
     Private Sub ConcreteGestioneAttivita()
-        Dim drRisultatoLettura As OleDb.OleDbDataReader
         Dim lbgwProgress As clsBgwProgress
 
         Using oADOConn As New OleDb.OleDbConnection
@@ -226,10 +225,8 @@ Public NotInheritable Class MainForm
                                         ' dataset, and the closing message below is not reported.
                                         If mballElaborazioneStop = True Then Exit Sub
 
-                                        lpmstrUniqueIdRowOV.Value = drRigaVociOrdine.Item("art_physical_store_stock_id")
-                                        drRisultatoLettura = lcmdDeleteArs_Art_eCommerce.ExecuteReader(CommandBehavior.SingleRow)
-                                        Using drRisultatoLettura
-                                            If drRisultatoLettura.Read() Then
+                                        lpmstrUniqueIdRowOV.Value = drRigaVociOrdine.Item("ars_art_ecommerce_id")
+                                        lcmdDeleteArs_Art_eCommerce.ExecuteNonQuery()
 
                                                 ' Decimal.MinValue means the column has not been
                                                 ' read yet. The update is only attempted once all
@@ -240,8 +237,8 @@ Public NotInheritable Class MainForm
                                                 Dim ln_StockResiduo As Decimal = Decimal.MinValue
 
                                                 Try
-                                                    ls_ArtCodString = drRisultatoLettura.Item("idArticolo").ToString
-                                                    ls_DesArticolo = drRisultatoLettura.Item("Descrizione").ToString
+                                                    ls_ArtCodString = drRigaVociOrdine.Item("idArticolo").ToString
+                                                    ls_DesArticolo = drRigaVociOrdine.Item("Descrizione").ToString
                                                 Catch ex As Exception
                                                 End Try
 
@@ -249,9 +246,9 @@ Public NotInheritable Class MainForm
                                                 ' numeric, the row is logged as ERRORE and skipped.
                                                 ' Nothing is sent to the store for it.
                                                 Try
-                                                    ln_Stock1 = CDec(drRisultatoLettura.Item("stockTradizionale"))
-                                                    ln_Stock2 = CDec(drRisultatoLettura.Item("stockEcommerce1"))
-                                                    ln_Stock3 = CDec(drRisultatoLettura.Item("stockResiduo"))
+                                                    ln_Stock1 = CDec(drRigaVociOrdine.Item("stockTradizionale"))
+                                                    ln_Stock2 = CDec(drRigaVociOrdine.Item("stockEcommerce1"))
+                                                    ln_Stock3 = CDec(drRigaVociOrdine.Item("stockResiduo"))
                                                 Catch ex As Exception
                                                     lbgwProgress = New clsBgwProgress("Impossibile aggiornare lo stock dell'articolo")
                                                     lbgwProgress.idArticolo = ls_ArtCodString
@@ -265,7 +262,7 @@ Public NotInheritable Class MainForm
                                                 ' A missing or non-numeric value here counts as a
                                                 ' residual of 0.
                                                 Try
-                                                    ln_StockResiduo = CDec(drRisultatoLettura.Item("art_physical_store_stock_id"))
+                                                    ln_StockResiduo = CDec(drRigaVociOrdine.Item("art_physical_store_stock_id"))
                                                 Catch ex As Exception
                                                     ln_StockResiduo = 0
                                                 End Try
@@ -328,8 +325,6 @@ Public NotInheritable Class MainForm
                                                     lcmUpdateStockArs_Art_eCommerce.ExecuteNonQuery()
                                                 Catch ex As Exception
                                                 End Try
-                                            End If
-                                        End Using
                                     Next
                                     SyncWorker.ReportProgress(1, New clsBgwProgress("Non ci sono movimenti da processare !"))
                                 End Using
