@@ -86,17 +86,21 @@ Friend Module Harness
         Application.DoEvents()
     End Sub
 
-    Friend Function FreePort() As Integer
+    ''' <summary>
+    ''' Names a free port of 127.0.0.1 as the portal's address in the settings; gives the port.
+    ''' </summary>
+    Friend Function SetPortalOnFreePort() As Integer
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()
         Dim port As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
         listener.Stop()
+        SettingsStore.GetSettings().setValue("PortalUrl", String.Format("http://127.0.0.1:{0}/", port), "Sync")
         Return port
     End Function
 
-    Friend Sub SetPortal(ByVal port As Integer)
-        SettingsStore.GetSettings().setValue("PortalUrl", String.Format("http://127.0.0.1:{0}/", port), "Sync")
-    End Sub
+    Friend Function StartPortal() As PortalServer
+        Return New PortalServer(SetPortalOnFreePort())
+    End Function
 
     ''' <summary>
     ''' A new shop file with the shipped schema, named in the settings; each SQL statement fills it.

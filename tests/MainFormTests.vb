@@ -22,10 +22,8 @@ Public Class MainFormTests
     <Fact>
     Public Sub SyncPass_SendsTheBatchToThePortalAndLogsEachArticleNewestFirst()
         Using shop As SqliteConnection = QueuedShop(), form As MainForm = NewMainForm()
-            Dim port As Integer = FreePort()
-            SetPortal(port)
             Dim logged As Integer = form.LogEntries.Count
-            Using portal As New PortalServer(port)
+            Using portal As PortalServer = StartPortal()
                 RunPass(form)
 
                 Assert.Equal({StockA, StockB}, portal.Updates.Select(Function(u) CType(u("idArticolo"), Guid)))
@@ -47,7 +45,7 @@ Public Class MainFormTests
     <Fact>
     Public Sub SyncPass_WithThePortalStoppedLogsStillQueued()
         Using shop As SqliteConnection = QueuedShop(), form As MainForm = NewMainForm()
-            SetPortal(FreePort())
+            SetPortalOnFreePort()
 
             RunPass(form)
 
@@ -59,9 +57,7 @@ Public Class MainFormTests
     <Fact>
     Public Sub SyncPass_OnAnEmptyQueueSendsAndLogsNothing()
         Using shop As SqliteConnection = NewShop(), form As MainForm = NewMainForm()
-            Dim port As Integer = FreePort()
-            SetPortal(port)
-            Using portal As New PortalServer(port)
+            Using portal As PortalServer = StartPortal()
                 Dim logged As Integer = form.LogEntries.Count
 
                 RunPass(form)
@@ -76,9 +72,7 @@ Public Class MainFormTests
     <Fact>
     Public Sub PauseButton_TogglesTheRefreshAndStopsARunningPassAtItsNextRow()
         Using shop As SqliteConnection = QueuedShop(), form As MainForm = NewMainForm()
-            Dim port As Integer = FreePort()
-            SetPortal(port)
-            Using portal As New PortalServer(port)
+            Using portal As PortalServer = StartPortal()
                 Raise(form, "PauseButton_Click")
                 Dim paused As DevExpress.Utils.Svg.SvgImage = form.PauseButton.ImageOptions.SvgImage
                 Assert.Equal("Start", form.PauseButton.Text)
@@ -100,9 +94,7 @@ Public Class MainFormTests
     <Fact>
     Public Sub ExitButton_StopsTheTimersAndWaitsForTheRunningPass()
         Using shop As SqliteConnection = QueuedShop(), form As MainForm = NewMainForm()
-            Dim port As Integer = FreePort()
-            SetPortal(port)
-            Using portal As New PortalServer(port)
+            Using portal As PortalServer = StartPortal()
                 form.RefreshTimer.Enabled = True
                 form.EnableTimer.Enabled = True
                 Raise(form, "RefreshTimer_Tick")
