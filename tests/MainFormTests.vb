@@ -36,7 +36,7 @@ Public Class MainFormTests
             Assert.Equal({"C1", "Articolo C", "Impossibile aggiornare lo stock dell'articolo"}, GridRow(form, 0).Skip(1))
             Assert.Equal({"B1", "Articolo B", "OK"}, GridRow(form, 1).Skip(1))
             Assert.Equal({"A1", "Articolo A", "OK"}, GridRow(form, 2).Skip(1))
-            Dim errore As eComSyncDb.syncDb.ecLog = form.LogEntries.Cast(Of eComSyncDb.syncDb.ecLog)().Single(Function(l) l.Oid = form.LogEntries.Cast(Of eComSyncDb.syncDb.ecLog)().Max(Function(m) m.Oid))
+            Dim errore As eComSyncDb.syncDb.ecLog = form.LogEntries.Cast(Of eComSyncDb.syncDb.ecLog)().OrderBy(Function(l) l.Oid).Last()
             Assert.Contains("InvalidCastException", errore.logEsteso)
             Assert.Equal(ResourceStrings.LookupString(-270337924), form.StatusLabel.Text)
         End Using

@@ -220,12 +220,13 @@ Namespace DevExpress.Xpo
 
         Friend Function Load(ByVal type As Type) As List(Of Object)
             Dim items As New List(Of Object)
+            Dim properties As PropertyInfo() = Columns(type).ToArray()
             Using command As IDbCommand = NewCommand(String.Format("SELECT * FROM [{0}]", type.Name))
                 Using reader As IDataReader = command.ExecuteReader()
                     While reader.Read()
                         Dim item As XPObject = CType(Activator.CreateInstance(type, Me), XPObject)
                         item.Oid = CInt(reader("OID"))
-                        For Each column As PropertyInfo In Columns(type)
+                        For Each column As PropertyInfo In properties
                             Dim value As Object = reader(column.Name)
                             column.SetValue(item, If(value Is DBNull.Value, Nothing, Convert.ChangeType(value, column.PropertyType)))
                         Next
