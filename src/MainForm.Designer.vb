@@ -148,7 +148,7 @@ Partial Class MainForm
         Me.PauseButton.Size = New System.Drawing.Size(354, 34)
         Me.PauseButton.StyleController = Me.LayoutControl
         Me.PauseButton.TabIndex = 9
-        Me.PauseButton.Text = "Esci"
+        Me.PauseButton.Text = "Start "
         '
         'GridControl
         '
@@ -217,7 +217,7 @@ Partial Class MainForm
         Me.ExitButton.Size = New System.Drawing.Size(354, 34)
         Me.ExitButton.StyleController = Me.LayoutControl
         Me.ExitButton.TabIndex = 8
-        Me.ExitButton.Text = "Start "
+        Me.ExitButton.Text = "Esci"
         '
         'DetailLabel
         '

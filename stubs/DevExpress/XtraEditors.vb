@@ -80,6 +80,7 @@ Namespace DevExpress.XtraEditors
 
         Public Sub New()
             Appearance = New AppearanceObject(Me)
+            AutoSize = True
         End Sub
     End Class
 
