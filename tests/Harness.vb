@@ -94,7 +94,7 @@ Friend Module Harness
         listener.Start()
         Dim port As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
         listener.Stop()
-        SettingsStore.GetSettings().setValue("PortalUrl", String.Format("http://127.0.0.1:{0}/", port), "Sync")
+        SettingsStore.GetSettings().setValue("PortalUrl", String.Format("http://127.0.0.1:{0}/", port), synoTro.nf_getCConnect.SYNC_SECTION)
         Return port
     End Function
 
@@ -114,7 +114,7 @@ Friend Module Harness
                 command.ExecuteNonQuery()
             End Using
         Next
-        SettingsStore.GetSettings().setValue("ShopConnectionString", "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & file, "Sync")
+        SettingsStore.GetSettings().setValue("ShopConnectionString", "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & file, synoTro.nf_getCConnect.SYNC_SECTION)
         Return connection
     End Function
 
