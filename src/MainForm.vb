@@ -211,13 +211,15 @@ Public NotInheritable Class MainForm
                                 Using lcmUpdateStockArs_Art_eCommerce = New OleDb.OleDbCommand
                                     lcmUpdateStockArs_Art_eCommerce.Connection = oADOConn
                                     lcmUpdateStockArs_Art_eCommerce.CommandText = "UPDATE art_ecommerce SET art_ecommerce.stockEcommerce1 = ?, art_ecommerce.stockEcommerce2=?, art_ecommerce.stockEcommerce3=?, art_ecommerce.stockResiduo=? WHERE artCodString=?"
-                                    Dim lpmstrCodArticolo As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Guid)
-                                    Dim lpmstrNewStock1 As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Integer)
+                                    Dim lpmstrCodArticolo As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.VarWChar)
+                                    Dim lpmstrNewStock1 As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Decimal)
+                                    Dim lpmstrNewStock2 As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Decimal)
+                                    Dim lpmstrNewStock3 As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Decimal)
+                                    Dim lpmstrNewStockResiduo As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Decimal)
 
                                     Dim ls_ArtCodString As String = String.Empty
                                     Dim ls_DesArticolo As String = String.Empty
-                                    lpmstrNewStock1.Value = lintNumArs_Art_Ecommerce
-                                    lcmUpdateStockArs_Art_eCommerce.Parameters.AddRange(New OleDb.OleDbParameter() {lpmstrCodArticolo, lpmstrNewStock1})
+                                    lcmUpdateStockArs_Art_eCommerce.Parameters.AddRange(New OleDb.OleDbParameter() {lpmstrNewStock1, lpmstrNewStock2, lpmstrNewStock3, lpmstrNewStockResiduo, lpmstrCodArticolo})
 
                                     For Each drRigaVociOrdine As DataRow In dstRigheScelteTampa.Tables(0).Rows
                                         ' The pause flag is checked before each row, and the whole
@@ -262,7 +264,7 @@ Public NotInheritable Class MainForm
                                                 ' A missing or non-numeric value here counts as a
                                                 ' residual of 0.
                                                 Try
-                                                    ln_StockResiduo = CDec(drRigaVociOrdine.Item("art_physical_store_stock_id"))
+                                                    ln_StockResiduo = CDec(drRigaVociOrdine.Item("stockEcommerce3"))
                                                 Catch ex As Exception
                                                     ln_StockResiduo = 0
                                                 End Try
@@ -276,6 +278,9 @@ Public NotInheritable Class MainForm
                                                 If ln_StockResiduo <= 0 Then
 
                                                     If ln_Stock3 > Decimal.MinValue AndAlso ln_Stock1 > Decimal.MinValue AndAlso ln_Stock2 > Decimal.MinValue Then
+                                                        lpmstrNewStock1.Value = ln_Stock1
+                                                        lpmstrNewStock2.Value = ln_Stock2
+                                                        lpmstrNewStockResiduo.Value = ln_Stock3
                                                         Try
                                                             lrisIt = ConcreteAggiornaStockArticolo(CType(drRigaVociOrdine.Item("art_physical_store_stock_id"), Guid), ln_Stock1, ln_Stock2, ln_Stock3)
                                                         Catch ex As Exception
@@ -293,7 +298,8 @@ Public NotInheritable Class MainForm
                                                 Else
                                                     If ln_Stock3 > Decimal.MinValue AndAlso ln_Stock1 > Decimal.MinValue AndAlso ln_Stock2 > Decimal.MinValue Then
                                                         ' Combined figure is stockTradizionale +
-                                                        ' stockResiduo - stockEcommerce1 - residual. For
+                                                        ' stockResiduo - stockEcommerce1 - residual
+                                                        ' (stockEcommerce3). For
                                                         ' example 10 + 5 - 3 - 4 = 8. A negative result is
                                                         ' clamped, so 2 + 0 - 5 - 1 = -4 is sent as 0.
                                                         Dim ln_StockTotalEsp As Decimal = ln_Stock1 + ln_Stock3 - ln_Stock2
@@ -301,6 +307,9 @@ Public NotInheritable Class MainForm
                                                         If ln_StockTotalEsp < 0 Then
                                                             ln_StockTotalEsp = 0
                                                         End If
+                                                        lpmstrNewStock1.Value = ln_StockTotalEsp
+                                                        lpmstrNewStock2.Value = 0D
+                                                        lpmstrNewStockResiduo.Value = 0D
                                                         Try
                                                             lrisIt = ConcreteAggiornaStockArticolo(CType(drRigaVociOrdine.Item("art_physical_store_stock_id"), Guid), ln_StockTotalEsp, 0, 0)
                                                         Catch ex As Exception
@@ -314,11 +323,17 @@ Public NotInheritable Class MainForm
                                                     End If
                                                 End If
 
+                                                ' A call that threw has been reported above, and the
+                                                ' row is left as it is.
+                                                If lrisIt Is Nothing Then Continue For
                                                 lbgwProgress = New clsBgwProgress(ls_ArtCodString, ls_DesArticolo, lrisIt.portalResult)
                                                 lbgwProgress.statoLavoro = lrisIt.portalResult
                                                 SyncWorker.ReportProgress(99, lbgwProgress)
 
-                                                lpmstrCodArticolo.Value = lpmstrUniqueIdRowOV.Value
+                                                ' The row keeps the figures sent to the portal, with the
+                                                ' residual as read.
+                                                lpmstrNewStock3.Value = ln_StockResiduo
+                                                lpmstrCodArticolo.Value = drRigaVociOrdine.Item("arsArticolo")
                                                 ' A failure of the local stock update is ignored, so
                                                 ' the loop goes on with the next row.
                                                 Try
@@ -339,7 +354,7 @@ Public NotInheritable Class MainForm
     ''' <summary>
     ''' Every failure maps to portalResult KO_AncoraInCoda instead of an exception, with the
     ''' exception attached where there is one. That covers building or sending the request, a blank
-    ''' reply and a reply that is not valid JSON.
+    ''' reply, a reply that is not valid JSON and a reply of null.
     ''' </summary>
     Private Function ConcreteAggiornaStockArticolo(ByVal idArticolo As Guid, ByVal stock1 As Decimal, ByVal stock2 As Decimal, ByVal stockResiduo As Decimal) As clsRisultatoOperazione
         Dim lJsResult As String = String.Empty
@@ -368,7 +383,7 @@ Public NotInheritable Class MainForm
             lris.ex = ex
             Return lris
         End Try
-        Return lris
+        Return If(lris, New clsRisultatoOperazione With {.portalResult = "KO_AncoraInCoda"})
     End Function
 
     Private Delegate Sub ProgressCallback(ByVal oProgress As clsBgwProgress)

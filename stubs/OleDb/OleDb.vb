@@ -6,7 +6,9 @@ Namespace System.Data.OleDb
 
     Public Enum OleDbType
         [Integer] = 3
+        [Decimal] = 14
         Guid = 72
+        VarWChar = 202
     End Enum
 
     Public NotInheritable Class OleDbConnection
@@ -58,7 +60,9 @@ Namespace System.Data.OleDb
         ''' The SQLite command with the parameters' current values bound in order.
         ''' </summary>
         Friend Function CreateCommand() As SqliteCommand
-            Dim command As New SqliteCommand(CommandText, Connection.Connection)
+            ' Access takes table-qualified columns in an UPDATE's SET list; SQLite takes bare names.
+            Dim sql As String = Text.RegularExpressions.Regex.Replace(CommandText, "^UPDATE (\w+) SET .*", Function(m) m.Value.Replace(m.Groups(1).Value & ".", String.Empty))
+            Dim command As New SqliteCommand(sql, Connection.Connection)
             For Each parameter As OleDbParameter In Parameters
                 command.Parameters.Add(New SqliteParameter With {.Value = If(parameter.Value, DBNull.Value)})
             Next
