@@ -156,7 +156,10 @@ Friend NotInheritable Class Bootstrapper
 
                     End Try
 
-                Catch
+                Catch ex As Exception
+
+                    Dim err As New synoTro.clsErrorHandler("Errore di Sistema", ex, "")
+                    err.handleError(True)
 
                 End Try
 
@@ -189,13 +192,15 @@ Friend NotInheritable Class Bootstrapper
             End If
         End If
 
-        Dim dataLayer As IDataLayer = XpoDefault.GetDataLayer(cnn, DB.AutoCreateOption.DatabaseAndSchema)
+        Using dataLayer As IDataLayer = XpoDefault.GetDataLayer(cnn, DB.AutoCreateOption.DatabaseAndSchema)
 
-        Using uow As New Session(dataLayer)
+            Using uow As New Session(dataLayer)
 
-            uow.UpdateSchema(GetType(syncDb.BASE_ALL).Assembly)
+                uow.UpdateSchema(GetType(syncDb.BASE_ALL).Assembly)
 
-            uow.CreateObjectTypeRecords()
+                uow.CreateObjectTypeRecords()
+
+            End Using
 
         End Using
 
