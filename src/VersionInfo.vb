@@ -21,11 +21,11 @@ Public NotInheritable Class VersionInfo
     End Function
 
     Friend Shared Function FormatFullVersion() As String
-        Return String.Format("{0}.{1}.{2}.{3}", AppInstances.GetSplashForm().Info.Version.Major, AppInstances.GetSplashForm().Info.Version.Minor, AppInstances.GetSplashForm().Info.Version.Build, AppInstances.GetSplashForm().Info.Version.Revision)
+        Return String.Format("{0}.{1}.{2}.{3}", My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build, My.Application.Info.Version.Revision)
     End Function
 
     Friend Shared Function FormatShortVersion() As String
-        Return String.Format("{0}.{1}.{2}", AppInstances.GetSplashForm().Info.Version.Major, AppInstances.GetSplashForm().Info.Version.Minor, AppInstances.GetSplashForm().Info.Version.Build)
+        Return String.Format("{0}.{1}.{2}", My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
     End Function
 
     ''' <summary>
