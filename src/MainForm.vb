@@ -6,7 +6,7 @@ Public NotInheritable Class MainForm
     Private moDrag As Boolean
     Private moXOffset As Integer
     Private moYOffset As Integer
-    Private mmenSaSw As nf_getCConnect
+    Private moConnect As nf_getCConnect
     Private mballElaborazioneStop As Boolean = False
 
 #Region "Init Form And Avvio"
@@ -15,8 +15,8 @@ Public NotInheritable Class MainForm
 
         InitializeComponent()
 
-        mmenSaSw = New nf_getCConnect
-        mmenSaSw.ENT = False
+        moConnect = New nf_getCConnect
+        moConnect.ENT = False
 
     End Sub
 
@@ -45,7 +45,7 @@ Public NotInheritable Class MainForm
         EnableTimer.Enabled = True
 
         ' The pause flag starts False, so this turns RefreshTimer on as soon as the form loads.
-        ConcreteIsRunning()
+        AggiornaStatoEsecuzione()
 
     End Sub
 
@@ -101,14 +101,13 @@ Public NotInheritable Class MainForm
     End Sub
 
     ''' <summary>
-    ''' The first argument is the balloon text and the second its title. The balloon is asked to
-    ''' stay 3000 ms.
+    ''' The balloon is asked to stay 3000 ms.
     ''' </summary>
-    Friend Sub ShowTrayBalloon(ByVal as_Sender As String, ByVal ae_e As String, ByVal as_Source As ToolTipIcon)
+    Friend Sub ShowTrayBalloon(ByVal as_Text As String, ByVal as_Title As String, ByVal ae_Icon As ToolTipIcon)
 
-        TrayIcon.BalloonTipText = as_Sender
-        TrayIcon.BalloonTipTitle = ae_e
-        TrayIcon.BalloonTipIcon = as_Source
+        TrayIcon.BalloonTipText = as_Text
+        TrayIcon.BalloonTipTitle = as_Title
+        TrayIcon.BalloonTipIcon = ae_Icon
         TrayIcon.ShowBalloonTip(3000)
 
     End Sub
@@ -130,7 +129,7 @@ Public NotInheritable Class MainForm
     End Sub
 
     Private Sub SyncWorker_DoWork(ByVal as_Sender As Object, ByVal ae_e As System.ComponentModel.DoWorkEventArgs) Handles SyncWorker.DoWork
-        ConcreteGestioneAttivita()
+        GestioneAttivita()
     End Sub
 
     Private Sub SyncWorker_ProgressChanged(ByVal as_Sender As Object, ByVal ae_e As System.ComponentModel.ProgressChangedEventArgs) Handles SyncWorker.ProgressChanged
@@ -165,21 +164,21 @@ Public NotInheritable Class MainForm
     ''' Runs on the worker thread. It must not touch controls and reports to the UI only through
     ''' ReportProgress. Progress 1 carries a status text and 99 carries a result to be logged.
     ''' </summary>
-    Private Sub ConcreteGestioneAttivita()
+    Private Sub GestioneAttivita()
         Dim lbgwProgress As clsBgwProgress
 
         Using oADOConn As New OleDb.OleDbConnection
-            oADOConn.ConnectionString = mmenSaSw.ADO_CNSTR()
+            oADOConn.ConnectionString = moConnect.ADO_CNSTR()
             oADOConn.Open()
 
             ' Only the highest queue number is handled in a pass. Lower numbers wait for later
             ' ticks.
             Dim lintNumArs_Art_Ecommerce As Integer = -1
 
-            Using lmdvordineAdaElab = New OleDb.OleDbCommand
-                lmdvordineAdaElab.CommandText = "SELECT MAX(ars_art_ecommerce_num_ars) From ars_art_ecommerce"
-                lmdvordineAdaElab.Connection = oADOConn
-                Dim retVar As Object = lmdvordineAdaElab.ExecuteScalar()
+            Using lcmdMaxNumArs = New OleDb.OleDbCommand
+                lcmdMaxNumArs.CommandText = "SELECT MAX(ars_art_ecommerce_num_ars) From ars_art_ecommerce"
+                lcmdMaxNumArs.Connection = oADOConn
+                Dim retVar As Object = lcmdMaxNumArs.ExecuteScalar()
                 ' MAX returns DBNull on an empty queue, so the pass ends before any other command
                 ' runs.
                 If retVar Is Nothing OrElse retVar Is DBNull.Value Then
@@ -188,25 +187,25 @@ Public NotInheritable Class MainForm
                 End If
 
                 lintNumArs_Art_Ecommerce = CInt(retVar)
-                Using lcpmstrTest = New OleDb.OleDbCommand
-                    lcpmstrTest.Connection = oADOConn
-                    lcpmstrTest.CommandText = "SELECT ars_art_ecommerce.*, art_ecommerce.stockTradizionale, art_ecommerce.stockEcommerce1, art_ecommerce.stockEcommerce2, art_ecommerce.stockEcommerce3, art_ecommerce.stockResiduo, art_ecommerce.art_physical_store_stock_id From ars_art_ecommerce LEFT JOIN art_ecommerce ON (ars_art_ecommerce.arsArticolo = art_ecommerce.artCodString) WHERE (ars_art_ecommerce.ars_art_ecommerce_num_ars=?)"
+                Using lcmdLetturaArs_Art_eCommerce = New OleDb.OleDbCommand
+                    lcmdLetturaArs_Art_eCommerce.Connection = oADOConn
+                    lcmdLetturaArs_Art_eCommerce.CommandText = "SELECT ars_art_ecommerce.*, art_ecommerce.stockTradizionale, art_ecommerce.stockEcommerce1, art_ecommerce.stockEcommerce2, art_ecommerce.stockEcommerce3, art_ecommerce.stockResiduo, art_ecommerce.art_physical_store_stock_id From ars_art_ecommerce LEFT JOIN art_ecommerce ON (ars_art_ecommerce.arsArticolo = art_ecommerce.artCodString) WHERE (ars_art_ecommerce.ars_art_ecommerce_num_ars=?)"
                     ' OLE DB binds ? placeholders by position, so the order parameters are added
                     ' matters and their names do not.
                     Dim lpmstrNumArs = New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Integer)
                     lpmstrNumArs.Value = lintNumArs_Art_Ecommerce
-                    lcpmstrTest.Parameters.Add(lpmstrNumArs)
+                    lcmdLetturaArs_Art_eCommerce.Parameters.Add(lpmstrNumArs)
                     SyncWorker.ReportProgress(1, New clsBgwProgress("Lettura elemento da elaborare..."))
 
-                    Using ladpLettura = New OleDb.OleDbDataAdapter(lcpmstrTest)
-                        Using dstRigheScelteTampa = New System.Data.DataSet
-                            ladpLettura.Fill(dstRigheScelteTampa, "tabVociOrdine")
+                    Using ladpLettura = New OleDb.OleDbDataAdapter(lcmdLetturaArs_Art_eCommerce)
+                        Using dstRigheDaElaborare = New System.Data.DataSet
+                            ladpLettura.Fill(dstRigheDaElaborare, "tabVociOrdine")
 
                             Using lcmdDeleteArs_Art_eCommerce = New OleDb.OleDbCommand
                                 lcmdDeleteArs_Art_eCommerce.Connection = oADOConn
                                 lcmdDeleteArs_Art_eCommerce.CommandText = "DELETE FROM ars_art_ecommerce WHERE ars_art_ecommerce_id=?"
-                                Dim lpmstrUniqueIdRowOV As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Guid)
-                                lcmdDeleteArs_Art_eCommerce.Parameters.Add(lpmstrUniqueIdRowOV)
+                                Dim lpmstrIdArs_Art_eCommerce As New OleDb.OleDbParameter("@p1", OleDb.OleDbType.Guid)
+                                lcmdDeleteArs_Art_eCommerce.Parameters.Add(lpmstrIdArs_Art_eCommerce)
 
                                 Using lcmUpdateStockArs_Art_eCommerce = New OleDb.OleDbCommand
                                     lcmUpdateStockArs_Art_eCommerce.Connection = oADOConn
@@ -221,13 +220,13 @@ Public NotInheritable Class MainForm
                                     Dim ls_DesArticolo As String = String.Empty
                                     lcmUpdateStockArs_Art_eCommerce.Parameters.AddRange(New OleDb.OleDbParameter() {lpmstrNewStock1, lpmstrNewStock2, lpmstrNewStock3, lpmstrNewStockResiduo, lpmstrCodArticolo})
 
-                                    For Each drRigaVociOrdine As DataRow In dstRigheScelteTampa.Tables(0).Rows
+                                    For Each drRigaVociOrdine As DataRow In dstRigheDaElaborare.Tables(0).Rows
                                         ' The pause flag is checked before each row, and the whole
                                         ' pass ends at once. Rows not yet reached stay in the
                                         ' dataset, and the closing message below is not reported.
                                         If mballElaborazioneStop = True Then Exit Sub
 
-                                        lpmstrUniqueIdRowOV.Value = drRigaVociOrdine.Item("ars_art_ecommerce_id")
+                                        lpmstrIdArs_Art_eCommerce.Value = drRigaVociOrdine.Item("ars_art_ecommerce_id")
                                         lcmdDeleteArs_Art_eCommerce.ExecuteNonQuery()
 
                                                 ' Decimal.MinValue means the column has not been
@@ -282,7 +281,7 @@ Public NotInheritable Class MainForm
                                                         lpmstrNewStock2.Value = ln_Stock2
                                                         lpmstrNewStockResiduo.Value = ln_Stock3
                                                         Try
-                                                            lrisIt = ConcreteAggiornaStockArticolo(CType(drRigaVociOrdine.Item("art_physical_store_stock_id"), Guid), ln_Stock1, ln_Stock2, ln_Stock3)
+                                                            lrisIt = AggiornaStockArticolo(CType(drRigaVociOrdine.Item("art_physical_store_stock_id"), Guid), ln_Stock1, ln_Stock2, ln_Stock3)
                                                         Catch ex As Exception
                                                             lbgwProgress = New clsBgwProgress("Impossibile aggiornare lo stock dell'articolo")
                                                             lbgwProgress.idArticolo = ls_ArtCodString
@@ -311,7 +310,7 @@ Public NotInheritable Class MainForm
                                                         lpmstrNewStock2.Value = 0D
                                                         lpmstrNewStockResiduo.Value = 0D
                                                         Try
-                                                            lrisIt = ConcreteAggiornaStockArticolo(CType(drRigaVociOrdine.Item("art_physical_store_stock_id"), Guid), ln_StockTotalEsp, 0, 0)
+                                                            lrisIt = AggiornaStockArticolo(CType(drRigaVociOrdine.Item("art_physical_store_stock_id"), Guid), ln_StockTotalEsp, 0, 0)
                                                         Catch ex As Exception
                                                             lbgwProgress = New clsBgwProgress("Impossibile aggiornare lo stock dell'articolo")
                                                             lbgwProgress.idArticolo = ls_ArtCodString
@@ -356,7 +355,7 @@ Public NotInheritable Class MainForm
     ''' exception attached where there is one. That covers building or sending the request, a blank
     ''' reply, a reply that is not valid JSON and a reply of null.
     ''' </summary>
-    Private Function ConcreteAggiornaStockArticolo(ByVal idArticolo As Guid, ByVal stock1 As Decimal, ByVal stock2 As Decimal, ByVal stockResiduo As Decimal) As clsRisultatoOperazione
+    Private Function AggiornaStockArticolo(ByVal idArticolo As Guid, ByVal stock1 As Decimal, ByVal stock2 As Decimal, ByVal stockResiduo As Decimal) As clsRisultatoOperazione
         Dim lJsResult As String = String.Empty
         Dim lris As clsRisultatoOperazione = Nothing
         Try
@@ -442,13 +441,13 @@ Public NotInheritable Class MainForm
         ' A running pass stops at its next row. Turning pause off restarts the refresh timer, so
         ' the next tick begins a fresh pass.
         mballElaborazioneStop = Not mballElaborazioneStop
-        ConcreteIsRunning()
+        AggiornaStatoEsecuzione()
     End Sub
 
     ''' <summary>
     ''' Keeps the button face and RefreshTimer in step with the pause flag.
     ''' </summary>
-    Private Sub ConcreteIsRunning()
+    Private Sub AggiornaStatoEsecuzione()
         If mballElaborazioneStop = True Then
             PauseButton.ImageOptions.SvgImage = EmbeddedResources.basic_triangle_right_solid
             PauseButton.Text = "Start"
