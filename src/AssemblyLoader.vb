@@ -8,7 +8,7 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public NotInheritable Class AssemblyLoader
     <DllImport("kernel32.dll")>
-    Private Shared Function LoadLibrary(p0 As String) As IntPtr
+    Private Shared Function LoadLibrary(fileName As String) As IntPtr
     End Function
 
     Private Shared assembliesDictionary As Dictionary(Of String, Assembly) = Nothing
@@ -22,11 +22,10 @@ Public NotInheritable Class AssemblyLoader
         End If
         Dim loaded_assembly As Assembly = Nothing
         Dim bytes() As Byte = Nothing
-        loaded_assembly = Nothing
 
         Dim stream As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream(token)
         Try
-            If IsNothing(stream) Then Throw New Exception(token & Convert.ToString(ResourceStrings.LookupString(-270349913)))
+            If IsNothing(stream) Then Throw New Exception(token & ResourceStrings.LookupString(-270349913))
             ReDim bytes(CInt(stream.Length) - 1)
             stream.Read(bytes, 0, CInt(stream.Length))
 

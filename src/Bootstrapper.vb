@@ -126,9 +126,9 @@ Friend NotInheritable Class Bootstrapper
             End Try
         Else
 
-            Dim remoteVersion As New VersionInfo()
+            Dim storedVersion As New VersionInfo()
 
-            If Version.Parse(VersionInfo.FormatFullVersion()) > Version.Parse(remoteVersion.GetVersionText()) Then
+            If Version.Parse(VersionInfo.FormatFullVersion()) > Version.Parse(storedVersion.GetVersionText()) Then
 
                 Try
 

@@ -13,7 +13,6 @@ Public NotInheritable Class VersionInfo
             _versionText = FormatFullVersion()
             oSettings.setValue("Version", _versionText, AppPaths.GetDefaultSettingsKey())
         End If
-        oSettings = Nothing
     End Sub
 
     Friend Shared Function ParseVersion() As System.Version
