@@ -12,7 +12,7 @@ Friend NotInheritable Class AppPaths
     End Function
 
     Friend Shared Function GetStoredServer() As String
-        Return SettingsStore.GetSettings().getValue(ResourceStrings.LookupString(-270344897), String.Empty, ResourceStrings.LookupString(-270344884))
+        Return SettingsStore.GetSettings().getValue(ResourceStrings.LookupString(-270344897), String.Empty, GetDefaultSettingsKey())
     End Function
 
     Public Shared Function GetProductCode() As String
@@ -89,13 +89,13 @@ Friend NotInheritable Class AppPaths
 #Region " Setting Aree "
 
     Friend Shared Function GetPersonalDataFolder() As String
-        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ResourceStrings.LookupString(-270350136), ResourceStrings.LookupString(-270344938))
+        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ResourceStrings.LookupString(-270350136), GetCompanyName())
     End Function
 
     Friend Shared Function GetCustomDataFolder() As String
         ' Without flag 32 the stored value is ignored and the empty result means default folders.
         If LicenseManager.HasFeatureFlag32() Then
-            GetCustomDataFolder = SettingsStore.GetSettings().getValue(ResourceStrings.LookupString(-270347683), String.Empty, ResourceStrings.LookupString(-270344884))
+            GetCustomDataFolder = SettingsStore.GetSettings().getValue(ResourceStrings.LookupString(-270347683), String.Empty, GetDefaultSettingsKey())
         Else
             GetCustomDataFolder = String.Empty
         End If
@@ -112,7 +112,7 @@ Friend NotInheritable Class AppPaths
                 End If
             End If
 
-            SettingsStore.GetSettings().setValue(ResourceStrings.LookupString(-270347683), toSet, ResourceStrings.LookupString(-270344884))
+            SettingsStore.GetSettings().setValue(ResourceStrings.LookupString(-270347683), toSet, GetDefaultSettingsKey())
         End If
 
     End Sub
@@ -264,12 +264,12 @@ Friend NotInheritable Class AppPaths
         Dim settings As caltevex.com.DNSettings = SettingsStore.GetSettings()
         Dim enabled As Boolean = False
         ' A missing setting reads as False.
-        enabled = settings.getValue(ResourceStrings.LookupString(-270347408), enabled, ResourceStrings.LookupString(-270344884))
+        enabled = settings.getValue(ResourceStrings.LookupString(-270347408), enabled, GetDefaultSettingsKey())
         Return enabled
     End Function
 
     Public Shared Sub SetDiagnosticsEnabled(ByVal value As Boolean)
-        SettingsStore.GetSettings().setValue(ResourceStrings.LookupString(-270347408), CStr(value), ResourceStrings.LookupString(-270344884))
+        SettingsStore.GetSettings().setValue(ResourceStrings.LookupString(-270347408), CStr(value), GetDefaultSettingsKey())
     End Sub
 
     Public Shared Function GetCurrencyDecimalSeparator() As String
